@@ -38,7 +38,7 @@ Partial Public Class frmMain
         Dim cm As SqlClient.SqlCommand
         Dim dr As SqlClient.SqlDataReader
 
-        cn = New SqlClient.SqlConnection("user id=sa;password=;database=NorthWind;server=192.168.1.101")
+        cn = New SqlClient.SqlConnection(ConfigurationManager.ConnectionStrings("NorthWind").ConnectionString)
         cn.Open()
         cm = New SqlClient.SqlCommand("SELECT * FROM Customers", cn)
         dr = cm.ExecuteReader()
