@@ -64,8 +64,7 @@ Partial Public Class frmMain
         cm = New SqlClient.SqlCommand(sSQL, cn)
         cm.Parameters.AddWithValue("@CompanyName", cmbCustomers.Text)
         dr = cm.ExecuteReader()
-        ' If the customer has no orders the list stays empty, no order gets selected, and the
-        ' previous order's dates and lines stay on screen.
+        ' If the customer has no orders the list stays empty and no order gets selected.
         cmbOrders.Items.Clear()
         Do While dr.Read()
             cmbOrders.Items.Add(dr("OrderID"))
@@ -154,6 +153,11 @@ Partial Public Class frmMain
         Call LoadOrders()
         If cmbOrders.Items.Count > 0 Then
             cmbOrders.SelectedIndex = 0
+        Else
+            cmbOrders.Text = ""
+            txtOrdered.Text = ""
+            txtShipped.Text = ""
+            lvwOrder.Items.Clear()
         End If
     End Sub
 

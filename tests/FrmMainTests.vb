@@ -28,6 +28,9 @@ Public Class FrmMainTests
         Assert.Equal(0, f.cmbOrders.SelectedIndex)
         f.cmbCustomers.SelectedIndex = 2
         Assert.Equal(0, f.cmbOrders.Items.Count)
+        ' Nothing of the previous customer's order stays on screen.
+        Assert.Equal({"", "", ""}, {f.cmbOrders.Text, f.txtOrdered.Text, f.txtShipped.Text})
+        Assert.Equal(0, f.lvwOrder.Items.Count)
         f.Close()
     End Sub
 
