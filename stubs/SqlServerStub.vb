@@ -27,7 +27,8 @@ Module SqlServerStub
         Do
             Dim hdr = r.ReadBytes(8)
             If hdr.Length < 8 Then Exit Do
-            msg.Write(r.ReadBytes(hdr(2) * 256 + hdr(3) - 8), 0, hdr(2) * 256 + hdr(3) - 8)
+            Dim data = r.ReadBytes(hdr(2) * 256 + hdr(3) - 8)
+            msg.Write(data, 0, data.Length)
             If (hdr(1) And 1) = 0 Then Continue Do
             Dim body = msg.ToArray()
             msg.SetLength(0)
