@@ -1,4 +1,5 @@
-' The jobs of frmMain, run against the SQL Server stand-in of stubs/ loaded with src/northwind.sql.
+' What frmMain does on start, on choosing a customer or an order and on close, run against the
+' SQL Server stand-in of stubs/ loaded with src/northwind.sql.
 Public Class FrmMainTests
     Private Shared Function Open() As frmMain
         Dim f As New frmMain()
